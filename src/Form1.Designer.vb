@@ -33,6 +33,7 @@ Partial Class Form1
         Me.lbllines = New System.Windows.Forms.Label
         Me.txtDelay = New System.Windows.Forms.TextBox
         Me.Label4 = New System.Windows.Forms.Label
+        Me.Button1 = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'Label1
@@ -129,11 +130,21 @@ Partial Class Form1
         Me.Label4.TabIndex = 10
         Me.Label4.Text = "Delay"
         '
+        'Button1
+        '
+        Me.Button1.Location = New System.Drawing.Point(107, 226)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(75, 23)
+        Me.Button1.TabIndex = 12
+        Me.Button1.Text = "Button1"
+        Me.Button1.UseVisualStyleBackColor = True
+        '
         'Form1
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(503, 261)
+        Me.Controls.Add(Me.Button1)
         Me.Controls.Add(Me.txtDelay)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.txtLines)
@@ -162,5 +173,6 @@ Partial Class Form1
     Friend WithEvents lbllines As System.Windows.Forms.Label
     Friend WithEvents txtDelay As System.Windows.Forms.TextBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Button1 As System.Windows.Forms.Button
 
 End Class
