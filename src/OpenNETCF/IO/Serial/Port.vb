@@ -31,9 +31,7 @@ Namespace OpenNETCF.IO.Serial
         ''' Opens the port and raises DTR; False when the port cannot be opened.
         ''' </summary>
         Public Function Open() As Boolean
-            Close()
             m_objPort = New SerialPort(m_szName, m_objSettings.BaudRate)
-            m_objPort.Handshake = Handshake.None
             Try
                 m_objPort.Open()
                 m_objPort.DtrEnable = True
