@@ -13,7 +13,6 @@ Public Class Form1Tests
     ''' </summary>
     Private Shared Function Print(ByVal form As Form1, ByVal button As Button, ByVal bLinked As Boolean, ByRef bDone As Boolean) As String
         Dim szOut = Path.GetFullPath("printed-test.txt")
-        File.Delete(szOut)
         File.WriteAllText(szOut, "")
         Dim objPrinter As Process = Nothing
         If bLinked Then
