@@ -132,7 +132,7 @@ Public Class Form1
             Dim arrBytes As Byte()
             arrBytes = Nothing
             FormatBytes("Ticket " & iTicketNo & vbLf, arrBytes)
-            WriteData(arrBytes)
+            bReturn = WriteData(arrBytes)
 
             ' A line count of 0 or less sends the header with no sample lines.
             For iL As Integer = 1 To iLines
@@ -145,7 +145,7 @@ Public Class Form1
                 FormatBytes(vbLf, arrBytes)
                 bReturn = WriteData(arrBytes)
                 If bReturn = True Then
-                    Threading.Thread.Sleep(iDelay)
+                    Threading.Thread.Sleep(Math.Max(iDelay, 0))
                 End If
             End If
 
@@ -186,7 +186,8 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' True only if every byte was written; an empty array or the first failed write returns False.
+    ''' True only if every byte was written; an empty array or the first failed write returns False,
+    ''' and a byte fails when the printer does not assert DSR within the write timeout.
     ''' </summary>
     Private Function WriteData(ByVal arrData As Byte()) As Boolean
         Dim bReturn As Boolean = False
@@ -195,20 +196,24 @@ Public Class Form1
             Dim bDSR As Boolean
             Dim bCD As Boolean
 
-            ' Spins until the printer asserts DSR; CTS and CD are read but never end the wait.
+            ' Spins until the printer asserts DSR or the write timeout runs out; CTS and CD are read but
+            ' never end the wait.
+            Dim iStart As Integer = Environment.TickCount
             Do
                 bCTS = m_objPort.CtsHolding
                 bDSR = m_objPort.DsrHolding
                 bCD = m_objPort.CDHolding
                 If bDSR Then Exit Do
-            Loop
+            Loop Until Environment.TickCount - iStart > m_objPort.WriteTimeout
             ' Bytes go out one at a time so DSR is checked before each one.
             Dim arrOut(0) As Byte
             arrOut(0) = b
             Try
+                If Not bDSR Then Throw New TimeoutException("The printer did not assert DSR")
                 m_objPort.Write(arrOut, 0, arrOut.Length)
                 bReturn = True
             Catch ex As Exception
+                bReturn = False
                 MsgBox("The Write Error Occured : " & ex.Message)
             End Try
             If bReturn = False Then Exit For

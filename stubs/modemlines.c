@@ -1,10 +1,12 @@
 /* Stand-in for a serial printer's modem lines, which Linux pseudo-terminals lack.
  * Preloaded into the program (LD_PRELOAD), it answers TIOCMGET, TIOCMSET, TIOCMBIS and TIOCMBIC
  * for pty slaves (character devices of major 136 to 143): it keeps the lines that were set and
- * reports DSR, CTS and CD as asserted, the printer being ready. Every other call goes on to the
- * real ioctl. Build: gcc -shared -fPIC -o stubs/modemlines.so stubs/modemlines.c -ldl */
+ * reports DSR, CTS and CD as asserted while the printer can take more bytes, and none while it
+ * cannot or once it has gone. Every other call goes on to the real ioctl.
+ * Build: gcc -shared -fPIC -o stubs/modemlines.so stubs/modemlines.c -ldl */
 #define _GNU_SOURCE
 #include <dlfcn.h>
+#include <poll.h>
 #include <stdarg.h>
 #include <sys/ioctl.h>
 #include <sys/stat.h>
@@ -23,7 +25,10 @@ int ioctl(int fd, unsigned long request, ...)
         && fstat(fd, &st) == 0 && S_ISCHR(st.st_mode)
         && major(st.st_rdev) >= 136 && major(st.st_rdev) <= 143) {
         int *bits = arg;
-        if (request == TIOCMGET) *bits = lines | TIOCM_DSR | TIOCM_CTS | TIOCM_CD;
+        int in = TIOCM_DSR | TIOCM_CTS | TIOCM_CD;
+        struct pollfd p = { fd, POLLOUT, 0 };
+        int ready = poll(&p, 1, 0) > 0 && (p.revents & (POLLOUT | POLLHUP)) == POLLOUT;
+        if (request == TIOCMGET) *bits = (lines & ~in) | (ready ? in : 0);
         else if (request == TIOCMSET) lines = *bits;
         else if (request == TIOCMBIS) lines |= *bits;
         else lines &= ~*bits;

@@ -11,6 +11,7 @@ Namespace OpenNETCF.IO.Serial
         Private ReadOnly m_szName As String
         Private ReadOnly m_objSettings As HandshakeDsrDtr
         Private m_objPort As SerialPort = Nothing
+        Private Const DsrTimeout As Integer = 8000
 
         Public Property RThreshold As Integer
         Public Property InputLen As Integer
@@ -43,7 +44,8 @@ Namespace OpenNETCF.IO.Serial
         End Function
 
         ''' <summary>
-        ''' Sends the bytes one at a time, each once the other end asserts DSR.
+        ''' Sends the bytes one at a time, each once the other end asserts DSR; throws
+        ''' CommPortException when DSR stays down for DsrTimeout milliseconds.
         ''' </summary>
         Public WriteOnly Property Output As Byte()
             Set(ByVal value As Byte())
@@ -51,7 +53,9 @@ Namespace OpenNETCF.IO.Serial
                     Throw New CommPortException("Port not open")
                 End If
                 For i As Integer = 0 To value.Length - 1
+                    Dim iStart As Integer = Environment.TickCount
                     Do Until m_objPort.DsrHolding
+                        If Environment.TickCount - iStart > DsrTimeout Then Throw New CommPortException("DSR not asserted")
                         Threading.Thread.Sleep(1)
                     Loop
                     m_objPort.Write(value, i, 1)
