@@ -127,7 +127,6 @@ Public Class Form1
         End Try
         ' A port that did not open returns False, which ends the loop in Start_Click.
         If m_objPort.IsOpen Then
-            bReturn = True
 
             Dim arrBytes As Byte()
             arrBytes = Nothing
